@@ -101,7 +101,7 @@ static int load_stb(const char *filename, imgdes *img)
     int w, h, comp, channels = img->bits / 8;
     if (img->bits == 1 || !img->ibuff) return BAD_SIZE;
     unsigned char *pixels = stbi_load(filename, &w, &h, &comp, channels);
-    if (!pixels) return fopen(filename, "rb") ? BAD_FORMAT : BAD_OPN;
+    if (!pixels) return BAD_FORMAT; /* each caller has already opened the file */
     if (w != img->width || h != img->height) { stbi_image_free(pixels); return BAD_SIZE; }
     for (int y = 0; y < h; y++)
         memcpy(img->ibuff + (size_t)y * img->stride, pixels + (size_t)y * w * channels, (size_t)w * channels);
