@@ -116,6 +116,12 @@ namespace NorbeRel.Tests
 		}
 
 		[Test]
+		public void NoIdeInTheRunningObjectTableFindsNoAutomationObject()
+		{
+			Assert.That(new SkinCrafter().GetCurrentDTE(), Is.EqualTo(0));
+		}
+
+		[Test]
 		public void EditorOffersOnlySkfFiles()
 		{
 			string[] parts = new FilterProbe().Filter().Split('|');

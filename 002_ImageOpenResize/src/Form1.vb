@@ -44,6 +44,9 @@ Public Class Form1
     ''' from 'a'.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' New Bitmap(path) holds tempimage.png open until the Dispose at the end of this handler.
+        ' Later saves of tempimage.png depend on that release.
+        Dim myImage As Bitmap = New Bitmap(My.Application.Info.DirectoryPath & "\tempimage.png")
         ' FileMode.Create truncates an existing layout, so each run replaces both files entirely.
         Dim FileNum As IO.FileStream = New IO.FileStream(My.Settings.hlpath & "counter-strike\cstrike\resource\BackgroundLayout.txt", IO.FileMode.Create)
         Dim Str As IO.StreamWriter = New System.IO.StreamWriter(FileNum)
@@ -51,9 +54,6 @@ Public Class Form1
         Dim Str2 As IO.StreamWriter = New System.IO.StreamWriter(FileNum2)
         Dim loadingName As Integer = 1
         Dim loadingLetter As Integer = 97
-        ' New Bitmap(path) holds tempimage.png open until the Dispose at the end of this handler.
-        ' Later saves of tempimage.png depend on that release.
-        Dim myImage As Bitmap = New Bitmap(My.Application.Info.DirectoryPath & "\tempimage.png")
         Dim rowPassed As Boolean = False
         Dim StartY As Integer
         Dim StartX As Integer = 0
@@ -109,14 +109,13 @@ Public Class Form1
         ' Both writers are closed before conversion, and nothing more is written to the layouts.
         Str.Close() : Str2.Close()
         rowPassed = False : loadingLetter = 97 : loadingName = 1
-        ' Converts each PNG tile to a TGA with the same base name, then deletes the PNG. GDI+
-        ' cannot encode TGA, so tiles pass through PNG first.
+        ' Converts each PNG tile to a TGA with the same base name, then deletes the PNG once its
+        ' TGA is written. GDI+ cannot encode TGA, so tiles pass through PNG first.
         Do Until rowPassed
-            somethingpng(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png")
-            IO.File.Delete(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png")
+            If somethingpng(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png") = viclib.vicwin.FER_OK Then IO.File.Delete(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png")
             loadingLetter += 1
-            If loadingLetter > LoadingLetterToBreak Then loadingLetter = 97 : loadingName += 1
-            If loadingName > LoadingNameToBreak Then rowPassed = True : Exit Do
+            If loadingLetter >= LoadingLetterToBreak Then loadingLetter = 97 : loadingName += 1
+            If loadingName >= LoadingNameToBreak Then rowPassed = True : Exit Do
         Loop
         ' Releases the hold on tempimage.png.
         myImage.Dispose() : myImage = Nothing
@@ -218,6 +217,8 @@ Public Class Form1
                                 ' buffer.
                                 viclib.vicwin.freeimage(srcimg1)
                                 viclib.vicwin.copyimgdes(srcimg2, srcimg1)
+                            Else
+                                viclib.vicwin.freeimage(srcimg2)
                             End If
                         End If
                     End If
@@ -259,11 +260,13 @@ Public Class Form1
 
             ' The destination starts at 0,0, so tile pixel (0,0) is source pixel (PosX, PosY).
             g.DrawImage(OrginImg, ImgSize, CropDim.X, CropDim.Y, CropDim.Width, CropDim.Height, GraphicsUnit.Pixel)
+            CropImg.Save(oPath, System.Drawing.Imaging.ImageFormat.Png)
         Catch ex As Exception
             MsgBox("CROP ERR: " + ex.ToString)
             Throw ex
         Finally
-            CropImg.Save(oPath, System.Drawing.Imaging.ImageFormat.Png)
+            If Not (g Is Nothing) Then g.Dispose()
+            If Not (CropImg Is Nothing) Then CropImg.Dispose()
         End Try
     End Sub
 
@@ -512,11 +515,12 @@ Public Class Form1
                 End With
             End If
         End If
-        If Not tempimagelo Is Nothing Then
+        ' A cleared list (index -1) holds no size, so nothing is resampled until an item is chosen.
+        If Not tempimagelo Is Nothing And ComboBox1.SelectedIndex <> -1 Then
             ' Custom item 0 is skipped because it is not a size.
             If RadioButton3.Checked = True And ComboBox1.SelectedIndex <> 0 Then
                 ' GDI+ cannot decode TGA, so only .tga sources go through freeImag3 here.
-                If Not IO.Path.GetExtension(tempimagelo) = ".tga" Then
+                If Not IO.Path.GetExtension(tempimagelo).ToLower = ".tga" Then
                     Dim wh() As String = ComboBox1.SelectedItem.Split("x")
 
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
@@ -556,7 +560,7 @@ Public Class Form1
                     PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                 End If
             ElseIf Not RadioButton3.Checked Then
-                If Not IO.Path.GetExtension(tempimagelo) = ".tga" Then
+                If Not IO.Path.GetExtension(tempimagelo).ToLower = ".tga" Then
                     Dim wh() As String = ComboBox1.SelectedItem.Split("x")
 
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)

@@ -47,8 +47,9 @@ Public Class frmExplorerLike
         lstFiles.Items.Clear()
         If cboFilter.SelectedIndex < 0 Or Not IO.Directory.Exists(txtPath.Text) Then Exit Sub
         For Each pattern As String In m_Filter(cboFilter.SelectedIndex * 2 + 1).Split(";"c)
-            For Each file As String In IO.Directory.GetFiles(txtPath.Text, pattern)
-                If Not lstFiles.Items.Contains(IO.Path.GetFileName(file)) Then lstFiles.Items.Add(IO.Path.GetFileName(file))
+            ' Patterns match without regard to case, so "*.tga" also lists "A.TGA".
+            For Each file As String In IO.Directory.GetFiles(txtPath.Text)
+                If IO.Path.GetFileName(file).ToLower Like pattern.ToLower And Not lstFiles.Items.Contains(IO.Path.GetFileName(file)) Then lstFiles.Items.Add(IO.Path.GetFileName(file))
             Next
         Next
     End Sub

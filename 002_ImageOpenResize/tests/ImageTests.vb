@@ -42,6 +42,19 @@ Public Class ImageTests
         m_Form.ComboBox1.SelectedIndex = 0
         Assert.That(TempImageSize(), [Is].EqualTo(New Size(1600, 900)))
         Assert.That(m_Form.PictureBox1.Image.Size, [Is].EqualTo(New Size(1600, 900)))
+
+        WriteTga(m_Folder & "/upper.TGA", Gradient(32, 20))
+        Open(m_Folder & "/upper.TGA")
+        m_Form.ComboBox1.SelectedIndex = 1
+        Assert.That(TempImageSize(), [Is].EqualTo(New Size(1680, 1050)))
+
+        ' Custom has no item 1, so its item 0 opens the add dialog; the list is refilled with
+        ' nothing chosen, and nothing is resampled.
+        Using answerer As New DialogAnswerer(Sub(dialog) CType(dialog, Add_Resolution).btnOK.PerformClick())
+            m_Form.RadioButton3.Checked = True
+        End Using
+        Assert.That(m_Form.ComboBox1.Items, Has.Member("1024 x 768"))
+        Assert.That(TempImageSize(), [Is].EqualTo(New Size(1680, 1050)))
     End Sub
 
     <Test>

@@ -140,19 +140,25 @@ namespace NorbeRel
 					ATL.Module1.CreateBindCtx2(0,ref bindCtx);
 			        
 					System.Diagnostics.Process pr = System.Diagnostics.Process.GetCurrentProcess();
-					// The wanted entry's display name contains both the DTE identifier and this
+					// The wanted entry's display name contains the DTE identifier and ends with this
 					// process id, e.g. ":4242" for process 4242, which selects the IDE instance
 					// hosting this designer.
 					strCurrProcIDName = ":" + pr.Id.ToString();
 					int i = 0;
 					do
 					{
+						// Slots past the fetched entries stay null: none of the entries matched.
+						if(monikers[i] == null)
+						{
+							i = 100;
+							break;
+						}
 						monikers[i].GetDisplayName(bindCtx,null,out strBufferName);
 						if(strBufferName != null)
 						{
 							if(strBufferName.IndexOf(strVSAppName) != -1)
 							{
-								if(strBufferName.IndexOf(strCurrProcIDName) != -1)
+								if(strBufferName.EndsWith(strCurrProcIDName))
 								{
 									break;
 								}
