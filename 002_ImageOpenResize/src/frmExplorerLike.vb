@@ -46,9 +46,10 @@ Public Class frmExplorerLike
         MyBase.ShowFolder(folder)
         lstFiles.Items.Clear()
         If cboFilter.SelectedIndex < 0 Or Not IO.Directory.Exists(txtPath.Text) Then Exit Sub
+        ' Patterns match without regard to case, so "*.tga" also lists "A.TGA".
+        Dim files() As String = IO.Directory.GetFiles(txtPath.Text)
         For Each pattern As String In m_Filter(cboFilter.SelectedIndex * 2 + 1).Split(";"c)
-            ' Patterns match without regard to case, so "*.tga" also lists "A.TGA".
-            For Each file As String In IO.Directory.GetFiles(txtPath.Text)
+            For Each file As String In files
                 If IO.Path.GetFileName(file).ToLower Like pattern.ToLower And Not lstFiles.Items.Contains(IO.Path.GetFileName(file)) Then lstFiles.Items.Add(IO.Path.GetFileName(file))
             Next
         Next
