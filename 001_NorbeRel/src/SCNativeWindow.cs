@@ -85,9 +85,9 @@ public class SCNativeWindow: NativeWindow, IDisposable {
 		ReleaseHandle();
 	}
 
-	protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposed) 
+	protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) 
 	{
-		if(disposed) 
+		if(disposing) 
 		{
 			Destroy();
 		}

@@ -63,7 +63,7 @@ namespace NorbeRel
 		{
 			return 0;
 		}
-		public void OnApplicationExit(object m,EventArgs t)
+		public void OnApplicationExit(object sender,EventArgs e)
 		{
 			// Attached only outside the designer, so decoration is torn down when the running
 			// application exits.
@@ -91,18 +91,18 @@ namespace NorbeRel
 			// happens.
 			InitDecoration(m_bInitDecoration);
 
-			string m_strFullFileName = null;
+			string strFullFileName = null;
 			if (m_skinFile != null) 
 			{
-				m_strFullFileName = m_skinFile;
+				strFullFileName = m_skinFile;
 				// A bare name such as theme.skf becomes StartupPath\theme.skf, which is where the
 				// design-time setter copies the file.
-				if(!System.IO.Path.IsPathRooted(m_strFullFileName))
+				if(!System.IO.Path.IsPathRooted(strFullFileName))
 				{
-					m_strFullFileName = System.Windows.Forms.Application.StartupPath + "\\" + m_skinFile;
+					strFullFileName = System.Windows.Forms.Application.StartupPath + "\\" + m_skinFile;
 				}
 
-				LoadSkinFromFile(m_strFullFileName);
+				LoadSkinFromFile(strFullFileName);
 				ApplySkin();
 			}
 		}
@@ -222,8 +222,8 @@ namespace NorbeRel
 							if(arSolutionBuild.Length > 0)
 							{
 
-								string mstrIndex = (string)arSolutionBuild.GetValue(0);
-								SCEnvDTE.SCProject scProject = scDTE.GetSolution().GetProjects().Item(mstrIndex);
+								string strStartupProject = (string)arSolutionBuild.GetValue(0);
+								SCEnvDTE.SCProject scProject = scDTE.GetSolution().GetProjects().Item(strStartupProject);
 								SCEnvDTE.SCConfiguration scConfig = scProject.GetConfigurationManager().GetActiveConfiguration();
 								if(scConfig != null)
 								{
@@ -234,8 +234,8 @@ namespace NorbeRel
 										// copy lands where the current build puts the executable.
 										strPathOut = (string)scProperty.GetValue(); 
 									}
-									string mstrTemp = System.IO.Path.GetFileName(value);
-									if(strPathOut != string.Empty && mstrTemp != string.Empty)
+									string strFileName = System.IO.Path.GetFileName(value);
+									if(strPathOut != string.Empty && strFileName != string.Empty)
 									{
 										// A relative output path is joined to the project folder:
 										// for C:\src\App\App.csproj and bin\Debug\ the result is
@@ -268,8 +268,8 @@ namespace NorbeRel
 										// must end with a separator; an existing file is
 										// overwritten, and only the bare name is kept for run
 										// time.
-										System.IO.File.Copy(value, strPathOut + mstrTemp, true); 
-										m_skinFile = mstrTemp;
+										System.IO.File.Copy(value, strPathOut + strFileName, true); 
+										m_skinFile = strFileName;
 
 									}
 								}
