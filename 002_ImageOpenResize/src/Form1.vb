@@ -112,7 +112,7 @@ Public Class Form1
         ' Converts each PNG tile to a TGA with the same base name, then deletes the PNG once its
         ' TGA is written. GDI+ cannot encode TGA, so tiles pass through PNG first.
         Do Until rowPassed
-            If somethingpng(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png") = viclib.vicwin.FER_OK Then IO.File.Delete(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png")
+            If loadpng_savetga(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png") = viclib.vicwin.FER_OK Then IO.File.Delete(My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & myImage.Width & "_" & loadingName & "_" & Chr(loadingLetter) & "_loading.png")
             loadingLetter += 1
             If loadingLetter >= LoadingLetterToBreak Then loadingLetter = 97 : loadingName += 1
             If loadingName >= LoadingNameToBreak Then rowPassed = True : Exit Do
@@ -127,7 +127,7 @@ Public Class Form1
     ''' Converts a JPEG to a TGA with the same base name in the application folder. Returns FER_OK,
     ''' or the code of the first step that failed.
     ''' </summary>
-    Public Function somethingjpg(ByVal filename As String)
+    Public Function loadjpg_savetga(ByVal filename As String)
         Dim jpgdata1 As viclib.vicwin.JpegData
         Dim res12 As Long
         Dim srcimg1 As viclib.vicwin.imgdes
@@ -143,8 +143,8 @@ Public Class Form1
                     ' The base name is the file name up to its first dot, so "a.b.jpg" becomes
                     ' "a.tga".
                     Dim parts() As String = filename.Split("\")
-                    Dim wot() As String = parts(parts.Length - 1).Split(".")
-                    Dim name As String = My.Application.Info.DirectoryPath & "\" & wot(0) & ".tga"
+                    Dim nameParts() As String = parts(parts.Length - 1).Split(".")
+                    Dim name As String = My.Application.Info.DirectoryPath & "\" & nameParts(0) & ".tga"
                     res12 = savetga(name, srcimg1, 100)
                 End If
                 ' Runs whenever allocimage succeeded, so a failed load or save still frees the
@@ -159,7 +159,7 @@ Public Class Form1
     ''' Same conversion for PNG, but the TGA goes into the game's resource\background folder next to
     ''' the source tile. The layout files name exactly this .tga path.
     ''' </summary>
-    Public Function somethingpng(ByVal filename As String)
+    Public Function loadpng_savetga(ByVal filename As String)
 
         Dim pngData As viclib.vicwin.PngData
         Dim res12 As Long
@@ -176,10 +176,10 @@ Public Class Form1
 
                 If res12 = viclib.vicwin.FER_OK Then
                     Dim parts() As String = filename.Split("\")
-                    Dim wot() As String = parts(parts.Length - 1).Split(".")
+                    Dim nameParts() As String = parts(parts.Length - 1).Split(".")
                     ' Only the part before the first dot is kept, and tile names contain no other
                     ' dot.
-                    Dim name As String = My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & wot(0) & ".tga"
+                    Dim name As String = My.Settings.hlpath & "counter-strike\cstrike\resource\background\" & nameParts(0) & ".tga"
                     res12 = savetga(name, srcimg1, 100)
                 End If
                 viclib.vicwin.freeimage(srcimg1)
@@ -191,7 +191,7 @@ Public Class Form1
     ''' Reads foo.bmp from the application folder and writes test.tga there. 1-bit images are
     ''' widened to 8-bit first.
     ''' </summary>
-    Public Function loadbmp_savejpg() As Long
+    Public Function loadbmp_savetga() As Long
         Dim bmpinfo1 As viclib.vicwin.BITMAPINFOHEADER
         Dim filename1 As String = My.Application.Info.DirectoryPath & "\foo.bmp"
         Dim res12 As Long
@@ -225,8 +225,8 @@ Public Class Form1
 
                     If res12 = viclib.vicwin.FER_OK Then
 
-                        Dim blarr As String = My.Application.Info.DirectoryPath & "\test.tga"
-                        res12 = savetga(blarr, srcimg1, 100)
+                        Dim name As String = My.Application.Info.DirectoryPath & "\test.tga"
+                        res12 = savetga(name, srcimg1, 100)
 
                     End If
                 End If
@@ -243,24 +243,20 @@ Public Class Form1
     ''' disposed here.
     ''' </summary>
     Private Sub cropImage2(ByVal Height As Integer, ByVal Width As Integer, ByVal BitmapImage As Bitmap, ByVal OutputPath As String, Optional PosX As Integer = 0, Optional PosY As Integer = 0)
-        Dim oPath As String = OutputPath
-        Dim OrgImg As Bitmap = BitmapImage
         Dim CropDim As Rectangle
         Dim CropImg As Bitmap
         Dim g As Graphics
         Try
-            Dim OrginImg As Bitmap = OrgImg
-            Dim wtf As New Rectangle(PosX, PosY, Width, Height)
-            CropDim = wtf
+            CropDim = New Rectangle(PosX, PosY, Width, Height)
             Dim ImgSize As New Rectangle(0, 0, Width, Height)
             ' Graphics.FromImage rejects indexed pixel formats. tempimage.png is written from 24
             ' or 32 bit bitmaps.
-            CropImg = New Bitmap(CropDim.Width, CropDim.Height, OrginImg.PixelFormat)
+            CropImg = New Bitmap(CropDim.Width, CropDim.Height, BitmapImage.PixelFormat)
             g = Graphics.FromImage(CropImg)
 
             ' The destination starts at 0,0, so tile pixel (0,0) is source pixel (PosX, PosY).
-            g.DrawImage(OrginImg, ImgSize, CropDim.X, CropDim.Y, CropDim.Width, CropDim.Height, GraphicsUnit.Pixel)
-            CropImg.Save(oPath, System.Drawing.Imaging.ImageFormat.Png)
+            g.DrawImage(BitmapImage, ImgSize, CropDim.X, CropDim.Y, CropDim.Width, CropDim.Height, GraphicsUnit.Pixel)
+            CropImg.Save(OutputPath, System.Drawing.Imaging.ImageFormat.Png)
         Catch ex As Exception
             MsgBox("CROP ERR: " + ex.ToString)
             Throw ex
@@ -276,8 +272,6 @@ Public Class Form1
     ''' </summary>
     Private Sub cropImage(ByVal Height As String, ByVal Width As String, ByVal Path As String, ByVal OutputPath As String)
 
-        Dim oPath As String = OutputPath
-        Dim cPath As String = Path
         Dim CropDim As Rectangle
         Dim CropImg As Bitmap
         Dim g As Graphics
@@ -285,9 +279,8 @@ Public Class Form1
         Try
             MsgBox("Crop " & Height & " x " & Width)
 
-            Dim OrginImg As Bitmap = New Bitmap(cPath)
-            Dim wtf As New Rectangle(0, 0, CInt(Width), CInt(Height))
-            CropDim = wtf
+            Dim OrginImg As Bitmap = New Bitmap(Path)
+            CropDim = New Rectangle(0, 0, CInt(Width), CInt(Height))
             Dim ImgSize As New Rectangle(0, 0, CInt(Width), CInt(Height))
             CropImg = New Bitmap(CropDim.Width, CropDim.Height, OrginImg.PixelFormat)
             g = Graphics.FromImage(CropImg)
@@ -297,7 +290,7 @@ Public Class Form1
             MsgBox("CROP ERR: " + ex.ToString)
             Throw ex
         Finally
-            CropImg.Save(oPath, System.Drawing.Imaging.ImageFormat.Bmp)
+            CropImg.Save(OutputPath, System.Drawing.Imaging.ImageFormat.Bmp)
 
         End Try
 
@@ -605,7 +598,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        somethingjpg(My.Application.Info.DirectoryPath & "\death-proof-05.jpg")
+        loadjpg_savetga(My.Application.Info.DirectoryPath & "\death-proof-05.jpg")
     End Sub
 
     ''' <summary>

@@ -101,11 +101,11 @@ Public Class ImageTests
     <Test>
     Public Sub ConversionsWriteTargaFilesAndAMissingFileWritesNothing()
         Gradient(40, 30).Save(m_Folder & "\photo.jpg", ImageFormat.Jpeg)
-        Assert.That(m_Form.somethingjpg(m_Folder & "\photo.jpg"), [Is].EqualTo(viclib.vicwin.FER_OK))
+        Assert.That(m_Form.loadjpg_savetga(m_Folder & "\photo.jpg"), [Is].EqualTo(viclib.vicwin.FER_OK))
         Using converted As Bitmap = freeImag3.fromFile(My.Application.Info.DirectoryPath & "\photo.tga").toBitmap()
             Assert.That(converted.Size, [Is].EqualTo(New Size(40, 30)))
         End Using
-        Assert.That(m_Form.somethingjpg(m_Folder & "\missing.jpg"), [Is].Not.EqualTo(viclib.vicwin.FER_OK))
+        Assert.That(m_Form.loadjpg_savetga(m_Folder & "\missing.jpg"), [Is].Not.EqualTo(viclib.vicwin.FER_OK))
         Assert.That(File.Exists(My.Application.Info.DirectoryPath & "\missing.tga"), [Is].False)
 
         ' A 16 x 2 one-bit picture, black and white palette: top row alternates white and black,
@@ -115,7 +115,7 @@ Public Class ImageTests
         bmp.AddRange({0, 0, 0, 0, 255, 255, 255, 0, 0, 0, 0, 0, &HAA, &HAA, 0, 0})
         File.WriteAllBytes(My.Application.Info.DirectoryPath & "\foo.bmp", bmp.ToArray())
         File.Delete(My.Application.Info.DirectoryPath & "\test.tga")
-        Assert.That(m_Form.loadbmp_savejpg(), [Is].EqualTo(viclib.vicwin.FER_OK))
+        Assert.That(m_Form.loadbmp_savetga(), [Is].EqualTo(viclib.vicwin.FER_OK))
         Using widened As Bitmap = freeImag3.fromFile(My.Application.Info.DirectoryPath & "\test.tga").toBitmap()
             Assert.That({widened.GetPixel(0, 0), widened.GetPixel(1, 0), widened.GetPixel(0, 1)}, [Is].EqualTo({Color.FromArgb(255, 255, 255), Color.FromArgb(0, 0, 0), Color.FromArgb(0, 0, 0)}))
         End Using
