@@ -431,15 +431,15 @@ Public Class Form1
                         Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                         Dim hs As String = wh(1).Remove(0, 1)
 
-                        Dim peepo = New Bitmap(.FileName)
+                        Dim oldImage = New Bitmap(.FileName)
                         ' Resamples to exactly the chosen resolution. This bitmap, saved as
                         ' tempimage.png, is what Button1 cuts.
-                        Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                        Dim hello = Graphics.FromImage(peepoo)
-                        hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                        hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                        PictureBox1.Image = peepoo
-                        peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                        Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                        Dim g = Graphics.FromImage(newImage)
+                        g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                        g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                        PictureBox1.Image = newImage
+                        newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                         ' The window is 42 px taller than the image to leave room for the bottom
                         ' row of controls.
                         Me.Size = New Size(ws, CInt(hs) + 42)
@@ -461,13 +461,13 @@ Public Class Form1
                         Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                         Dim hs As String = wh(1).Remove(0, 1)
 
-                        Dim peepo = New Bitmap(PictureBox1.Image)
-                        Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
-                        Dim hello = Graphics.FromImage(peepoo)
-                        hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                        hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                        PictureBox1.Image = peepoo
-                        peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                        Dim oldImage = New Bitmap(PictureBox1.Image)
+                        Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                        Dim g = Graphics.FromImage(newImage)
+                        g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                        g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                        PictureBox1.Image = newImage
+                        newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                         Me.Size = New Size(ws, CInt(hs) + 42)
                         PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                     End If
@@ -519,13 +519,13 @@ Public Class Form1
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                     Dim hs As String = wh(1).Remove(0, 1)
 
-                    Dim peepo = New Bitmap(tempimagelo)
-                    Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    Dim hello = Graphics.FromImage(peepoo)
-                    hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                    hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                    PictureBox1.Image = peepoo
-                    peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                    Dim oldImage = New Bitmap(tempimagelo)
+                    Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Dim g = Graphics.FromImage(newImage)
+                    g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                    g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                    PictureBox1.Image = newImage
+                    newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                     Me.Size = New Size(ws, CInt(hs) + 42)
                     PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                 Else
@@ -542,13 +542,13 @@ Public Class Form1
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                     Dim hs As String = wh(1).Remove(0, 1)
 
-                    Dim peepo = New Bitmap(pFIeImage.toBitmap())
-                    Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    Dim hello = Graphics.FromImage(peepoo)
-                    hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                    hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                    PictureBox1.Image = peepoo
-                    peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                    Dim oldImage = New Bitmap(pFIeImage.toBitmap())
+                    Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Dim g = Graphics.FromImage(newImage)
+                    g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                    g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                    PictureBox1.Image = newImage
+                    newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                     Me.Size = New Size(ws, CInt(hs) + 42)
                     PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                 End If
@@ -559,13 +559,13 @@ Public Class Form1
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                     Dim hs As String = wh(1).Remove(0, 1)
 
-                    Dim peepo = New Bitmap(tempimagelo)
-                    Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    Dim hello = Graphics.FromImage(peepoo)
-                    hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                    hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                    PictureBox1.Image = peepoo
-                    peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                    Dim oldImage = New Bitmap(tempimagelo)
+                    Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Dim g = Graphics.FromImage(newImage)
+                    g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                    g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                    PictureBox1.Image = newImage
+                    newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                     Me.Size = New Size(ws, CInt(hs) + 42)
                     PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                 Else
@@ -582,13 +582,13 @@ Public Class Form1
                     Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                     Dim hs As String = wh(1).Remove(0, 1)
 
-                    Dim peepo = New Bitmap(pFIeImage.toBitmap())
-                    Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    Dim hello = Graphics.FromImage(peepoo)
-                    hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                    hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                    PictureBox1.Image = peepoo
-                    peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                    Dim oldImage = New Bitmap(pFIeImage.toBitmap())
+                    Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                    Dim g = Graphics.FromImage(newImage)
+                    g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                    g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                    PictureBox1.Image = newImage
+                    newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                     Me.Size = New Size(ws, CInt(hs) + 42)
                     PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                 End If
@@ -628,13 +628,13 @@ Public Class Form1
                             Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                             Dim hs As String = wh(1).Remove(0, 1)
 
-                            Dim peepo = New Bitmap(.FileName)
-                            Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                            Dim hello = Graphics.FromImage(peepoo)
-                            hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                            hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                            PictureBox1.Image = peepoo
-                            peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                            Dim oldImage = New Bitmap(.FileName)
+                            Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                            Dim g = Graphics.FromImage(newImage)
+                            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                            g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                            PictureBox1.Image = newImage
+                            newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                             Me.Size = New Size(ws, CInt(hs) + 42)
                             PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                         Else
@@ -653,13 +653,13 @@ Public Class Form1
                             Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                             Dim hs As String = wh(1).Remove(0, 1)
 
-                            Dim peepo = New Bitmap(PictureBox1.Image)
-                            Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
-                            Dim hello = Graphics.FromImage(peepoo)
-                            hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                            hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                            PictureBox1.Image = peepoo
-                            peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                            Dim oldImage = New Bitmap(PictureBox1.Image)
+                            Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                            Dim g = Graphics.FromImage(newImage)
+                            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                            g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                            PictureBox1.Image = newImage
+                            newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                             Me.Size = New Size(ws, CInt(hs) + 42)
                             PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                         End If
@@ -672,13 +672,13 @@ Public Class Form1
                             Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                             Dim hs As String = wh(1).Remove(0, 1)
 
-                            Dim peepo = New Bitmap(.FileName)
-                            Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
-                            Dim hello = Graphics.FromImage(peepoo)
-                            hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                            hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                            PictureBox1.Image = peepoo
-                            peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                            Dim oldImage = New Bitmap(.FileName)
+                            Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                            Dim g = Graphics.FromImage(newImage)
+                            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                            g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                            PictureBox1.Image = newImage
+                            newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                             Me.Size = New Size(ws, CInt(hs) + 42)
                             PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                         Else
@@ -697,13 +697,13 @@ Public Class Form1
                             Dim ws As String = wh(0).Remove(wh(0).Length - 1, 1)
                             Dim hs As String = wh(1).Remove(0, 1)
 
-                            Dim peepo = New Bitmap(PictureBox1.Image)
-                            Dim peepoo = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
-                            Dim hello = Graphics.FromImage(peepoo)
-                            hello.InterpolationMode = InterpolationMode.HighQualityBicubic
-                            hello.DrawImage(peepo, 0, 0, peepoo.Width, peepoo.Height)
-                            PictureBox1.Image = peepoo
-                            peepoo.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
+                            Dim oldImage = New Bitmap(PictureBox1.Image)
+                            Dim newImage = New Bitmap(ws, hs, System.Drawing.Imaging.PixelFormat.Format32bppRgb)
+                            Dim g = Graphics.FromImage(newImage)
+                            g.InterpolationMode = InterpolationMode.HighQualityBicubic
+                            g.DrawImage(oldImage, 0, 0, newImage.Width, newImage.Height)
+                            PictureBox1.Image = newImage
+                            newImage.Save(My.Application.Info.DirectoryPath & "\tempimage.png", ImageFormat.Png)
                             Me.Size = New Size(ws, CInt(hs) + 42)
                             PictureBox1.SizeMode = PictureBoxSizeMode.StretchImage
                         End If
