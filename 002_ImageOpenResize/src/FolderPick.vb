@@ -51,8 +51,3 @@ Public Class FolderPick
         If e.KeyCode = Keys.Enter Then ShowFolder(txtPath.Text) : e.SuppressKeyPress = True
     End Sub
 End Class
-
-''' <summary>The same picker, as the hidden Button4 opens it.</summary>
-Public Class Form2
-    Inherits FolderPick
-End Class

@@ -350,7 +350,7 @@ Public Class Form1
             ComboBox1.Items.Add("1680 x 1050")
         Else
             ComboBox1.Items.Clear()
-            Dim i As Object
+            Dim i As Integer
             For i = 0 To My.Settings.MyCustom.Count - 1
                 ComboBox1.Items.Add(My.Settings.MyCustom(i))
             Next
@@ -408,8 +408,8 @@ Public Class Form1
 
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim aa As New OpenFileDialog()
-        With aa
+        Dim dlg As New OpenFileDialog()
+        With dlg
             .AddExtension = True
             .CheckFileExists = True
             .CheckPathExists = True
@@ -613,8 +613,8 @@ Public Class Form1
     ''' Same loading path as Button2, but the file is picked through frmExplorerLike.
     ''' </summary>
     Private Sub Button3_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Dim aa As New frmExplorerLike()
-        With aa
+        Dim dlg As New frmExplorerLike()
+        With dlg
             .Filter = "Targa Images (.tga)|*.tga|Jpeg Images (.jpg)|*.jpg|Bmp Images (.bmp)|*.bmp|Png Images (.png)|*.png|All Recognized images|*.jpg;*.bmp;*.png;*.tga"
             .FilterIndex = 4
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -718,9 +718,9 @@ Public Class Form1
     End Sub
 
     Private Sub Button4_Click_1(ByVal sender As Object, ByVal e As EventArgs) Handles Button4.Click
-        Dim FolderPick As New Form2
+        Dim dlg As New FolderPick
 
-        With FolderPick
+        With dlg
             .Text = "Locate hl.exe path please..."
 
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
